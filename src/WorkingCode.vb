@@ -235,7 +235,7 @@ Module WorkingCode
         Dim sYear As String
 
 
-        sDay = CStr(Day(CDate(sDate)))
+        sDay = CStr(DateAndTime.Day(CDate(sDate)))
         sMonth = CStr(Month(CDate(sDate)))
         sYear = CStr(Year(CDate(sDate)))
 
