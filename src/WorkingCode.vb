@@ -28,7 +28,6 @@ Module WorkingCode
 
     Private Function RegKeyExists() As Boolean
         Dim sProds(2) As String
-        Dim sReg As String
         Dim rkKey As RegistryKey
         Dim bGotAProduct As Boolean = False
         sProds(0) = "Ralrato Reporting"
