@@ -186,21 +186,21 @@ Module WorkingCode
         Dim lWStream As New StreamWriter(lFStream)
         lWStream.BaseStream.Seek(0, SeekOrigin.End)
 
-        Dim msComponent As String
-        Dim msThread As String
-        Dim msFile As String
-        Dim msLogSize As Integer
-        msComponent = My.Application.Info.AssemblyName
-        msThread = "0"
-        msFile = My.Application.Info.DirectoryPath
+        Dim sComponent As String
+        Dim sThread As String
+        Dim sFile As String
+        Dim iLogSize As Integer
+        sComponent = My.Application.Info.AssemblyName
+        sThread = "0"
+        sFile = My.Application.Info.DirectoryPath
         ' This is the size limit in bytes, checked after every write.
-        msLogSize = 2000000
+        iLogSize = 2000000
 
-        lWStream.WriteLine("<![LOG[" & Line & "]LOG]!><time=" & Chr(34) & Right("0" & Hour(Now), 2) & ":" & Right("0" & Minute(Now), 2) & ":" & Right("0" & Second(Now), 2) & ".000+240" & Chr(34) & " date=" & Chr(34) & LogDate(CStr(Today)) & Chr(34) & " component=" & Chr(34) & msComponent & Chr(34) & " context=" & Chr(34) & "" & Chr(34) & " type=" & Chr(34) & Type & Chr(34) & " thread=" & Chr(34) & msThread & Chr(34) & " file=" & Chr(34) & msFile & Chr(34) & ">")
+        lWStream.WriteLine("<![LOG[" & Line & "]LOG]!><time=" & Chr(34) & Right("0" & Hour(Now), 2) & ":" & Right("0" & Minute(Now), 2) & ":" & Right("0" & Second(Now), 2) & ".000+240" & Chr(34) & " date=" & Chr(34) & LogDate(CStr(Today)) & Chr(34) & " component=" & Chr(34) & sComponent & Chr(34) & " context=" & Chr(34) & "" & Chr(34) & " type=" & Chr(34) & Type & Chr(34) & " thread=" & Chr(34) & sThread & Chr(34) & " file=" & Chr(34) & sFile & Chr(34) & ">")
         lWStream.Close()
 
         'Check File's Size:
-        CheckLogfile(msLogSize)
+        CheckLogfile(iLogSize)
     End Sub
 
     Private Sub CheckLogfile(ByVal logsize As Long)
