@@ -196,7 +196,7 @@ Module WorkingCode
         ' This is the size limit in bytes, checked after every write.
         iLogSize = 2000000
 
-        lWStream.WriteLine("<![LOG[" & Line & "]LOG]!><time=" & Chr(34) & Right("0" & Hour(Now), 2) & ":" & Right("0" & Minute(Now), 2) & ":" & Right("0" & Second(Now), 2) & ".000+240" & Chr(34) & " date=" & Chr(34) & LogDate(CStr(Today)) & Chr(34) & " component=" & Chr(34) & sComponent & Chr(34) & " context=" & Chr(34) & "" & Chr(34) & " type=" & Chr(34) & Type & Chr(34) & " thread=" & Chr(34) & sThread & Chr(34) & " file=" & Chr(34) & sFile & Chr(34) & ">")
+        lWStream.WriteLine("<![LOG[" & Line & "]LOG]!><time=" & ControlChars.Quote & Right("0" & Hour(Now), 2) & ":" & Right("0" & Minute(Now), 2) & ":" & Right("0" & Second(Now), 2) & ".000+240" & ControlChars.Quote & " date=" & ControlChars.Quote & LogDate(CStr(Today)) & ControlChars.Quote & " component=" & ControlChars.Quote & sComponent & ControlChars.Quote & " context=" & ControlChars.Quote & "" & ControlChars.Quote & " type=" & ControlChars.Quote & Type & ControlChars.Quote & " thread=" & ControlChars.Quote & sThread & ControlChars.Quote & " file=" & ControlChars.Quote & sFile & ControlChars.Quote & ">")
         lWStream.Close()
 
         'Check File's Size:
