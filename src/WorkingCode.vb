@@ -104,23 +104,23 @@ Module WorkingCode
 
     Public Function ReadLicenseFile() As Boolean
         Dim sHold As String
-        Dim iInt As Integer
+        Dim iKey As Integer
         Dim iColon As Integer
         ReadLicenseFile = False
         Try
             sHold = My.Computer.FileSystem.ReadAllText(frmMain.txtKey.Text)
 
             ' Find the Key
-            iInt = sHold.IndexOf("LicenseKey")
+            iKey = sHold.IndexOf("LicenseKey")
             ' The label must not be at position 0. For "Company: Example Co" + CrLf + "LicenseKey:
-            ' ABC", iInt is 21, msCompany becomes "Example Co" and msLK becomes "ABC".
-            If iInt > 0 Then
-                Dim sHold2 As String = sHold.Substring(iInt)
-                iColon = sHold2.IndexOf(":")
-                msLK = sHold2.Substring(iColon + 1).Trim
+            ' ABC", iKey is 21, msCompany becomes "Example Co" and msLK becomes "ABC".
+            If iKey > 0 Then
+                Dim sKeyText As String = sHold.Substring(iKey)
+                iColon = sKeyText.IndexOf(":")
+                msLK = sKeyText.Substring(iColon + 1).Trim
 
                 ' Get Company
-                sHold = sHold.Substring(0, iInt - 1)
+                sHold = sHold.Substring(0, iKey - 1)
                 iColon = sHold.IndexOf(":")
                 sHold = sHold.Substring(iColon + 1)
                 msCompany = sHold.Trim
