@@ -58,13 +58,13 @@ Module WorkingCode
 
     Private Sub CheckProductsInstalled()
         Dim oCompany As New ES_Info.CompanyInput
-        Dim oBasic As New ES_Info.BasicHttpBinding_IESInfo
-        Dim sHold As String
+        Dim oClient As New ES_Info.BasicHttpBinding_IESInfo
+        Dim sProductReturned As String
         Try
             oCompany.LK = msLK
             AddLine("Sending LK to WebService", 1)
-            sHold = oBasic.ProductCheck(oCompany)
-            If sHold = "EAM" Then
+            sProductReturned = oClient.ProductCheck(oCompany)
+            If sProductReturned = "EAM" Then
                 'The LK they have in the registry is NOT for the product they have it in, so lets enter the LK wherever the 2nd hasn't put it
                 If goProducts(0) = "Ralrato Reporting" Then
                     WriteLKInfoToReg("Warranty Information Reporting")

@@ -20,7 +20,7 @@ Public Class frmMain
     End Sub
 
     Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
-        Dim retPRDCT As String = ""
+        Dim sProductReturned As String = ""
         Dim input As CompanyInput = New CompanyInput()
         Dim client As BasicHttpBinding_IESInfo = New BasicHttpBinding_IESInfo()
 
@@ -31,17 +31,17 @@ Public Class frmMain
             If ReadLicenseFile() Then
                 input.LK = msLK
                 AddLine("Sending LK to WebService", 1)
-                retPRDCT = client.ProductCheck(input)
-                AddLine("Product returned: " & retPRDCT, 1)
-                If retPRDCT = "EAM" Then
+                sProductReturned = client.ProductCheck(input)
+                AddLine("Product returned: " & sProductReturned, 1)
+                If sProductReturned = "EAM" Then
                     WriteLKInfoToReg("Ralrato Reporting")
                     WriteLKInfoToReg("Warranty Information Reporting")
-                ElseIf retPRDCT = "WIR" Then
+                ElseIf sProductReturned = "WIR" Then
                     WriteLKInfoToReg("Warranty Information Reporting")
-                ElseIf retPRDCT = "ER" Then
+                ElseIf sProductReturned = "ER" Then
                     WriteLKInfoToReg("Ralrato Reporting")
                 Else
-                    MsgBox(retPRDCT)
+                    MsgBox(sProductReturned)
                 End If
 
                 MsgBox("License Key has been imported successfully")
