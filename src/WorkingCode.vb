@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 Module WorkingCode
     Private msVersion As String = My.Application.Info.Version.ToString
     Private msLogFileName As String
-    Public goProducts(2) As String
+    Public gsProducts(2) As String
     Public msLK As String
     Public msCompany As String
     Public giNumProductsInstalled As Integer = 0
@@ -40,9 +40,9 @@ Module WorkingCode
                 ' When both products are present, the second pass overwrites msLK and msCompany.
                 msLK = CStr(rkKey.GetValue("LicenseKey"))
                 msCompany = CStr(rkKey.GetValue("CompanyName"))
-                ' The slot index follows sProds, so goProducts(0) stays empty when only the second
+                ' The slot index follows sProds, so gsProducts(0) stays empty when only the second
                 ' product is installed. Slot 2 is never filled here.
-                goProducts(i) = sProds(i)
+                gsProducts(i) = sProds(i)
                 giNumProductsInstalled += 1
                 bGotAProduct = True
             Catch ex As Exception
@@ -66,7 +66,7 @@ Module WorkingCode
             sProductReturned = oClient.ProductCheck(oCompany)
             If sProductReturned = "EAM" Then
                 'The LK they have in the registry is NOT for the product they have it in, so lets enter the LK wherever the 2nd hasn't put it
-                If goProducts(0) = "Ralrato Reporting" Then
+                If gsProducts(0) = "Ralrato Reporting" Then
                     WriteLKInfoToReg("Warranty Information Reporting")
                 Else
                     WriteLKInfoToReg("Ralrato Reporting")

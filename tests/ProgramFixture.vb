@@ -46,7 +46,7 @@ Public Class ProgramFixture
         File.Delete(LogFile)
         File.Delete(Path.ChangeExtension(LogFile, ".lo_"))
         WorkingCode.giNumProductsInstalled = 0
-        WorkingCode.goProducts = New String(2) {}
+        WorkingCode.gsProducts = New String(2) {}
         WorkingCode.msLK = Nothing
         WorkingCode.msCompany = Nothing
         Global.LicenseInput.My.MyProject.Forms.frmMain = Nothing

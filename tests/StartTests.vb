@@ -63,6 +63,6 @@ Public Class StartTests
         End Using
         Assert.Empty(Start())
         Assert.Equal(1, WorkingCode.giNumProductsInstalled)
-        Assert.Equal("Warranty Information Reporting", WorkingCode.goProducts(1))
+        Assert.Equal("Warranty Information Reporting", WorkingCode.gsProducts(1))
     End Sub
 End Class
